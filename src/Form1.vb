@@ -83,7 +83,7 @@ Partial Public Class Form1
     ''' </summary>
     Public Function tryDoVerb(FilePath As String, VerbName As String) As Boolean
         Try
-            Dim objShell = Activator.CreateInstance(Type.GetTypeFromProgID("Shell.Application"))
+            Dim objShell = CreateObject("Shell.Application")
             Dim objFolder = objShell.NameSpace("")
             Dim FileComObject = objFolder.ParseName(FilePath)
             If FileComObject Is Nothing Then
@@ -111,7 +111,7 @@ Partial Public Class Form1
     ''' </summary>
     Public Function isVerbAvailable(FilePath As String, VerbName As String) As Boolean
         Try
-            Dim objShell = Activator.CreateInstance(Type.GetTypeFromProgID("Shell.Application"))
+            Dim objShell = CreateObject("Shell.Application")
             Dim objFolder = objShell.NameSpace("")
             Dim FileComObject = objFolder.ParseName(FilePath)
             If FileComObject Is Nothing Then
@@ -157,6 +157,42 @@ Partial Public Class Form1
         If Not tryGetVerbFromShell32(Shell32VerbID.UnpinFromTaskbar, RetriveResult) Then Return False
         Return tryDoVerb(ExePath, RetriveResult)
     End Function
+    Public Function tryPinExeToTaskbar(Target As String, Optional Arguments As String = "", Optional WorkingDir As String = "", Optional IconPath As String = "", Optional IconIndex As Integer = Nothing, Optional WindowStyle As ProcessWindowStyle = Nothing, Optional HotKey As Keys = Nothing, Optional Description As String = "") As Boolean
+        Return tryPinAndEdit(Target, IO.Path.GetFileNameWithoutExtension(Target), Target, Arguments, WorkingDir, IconPath, IconIndex, WindowStyle, HotKey, Description)
+    End Function
+    ''' <summary>
+    ''' The shell offers no pin verb for a file that isn't an exe, so an empty placeholder exe with a
+    ''' random name is pinned instead and its pinned link is pointed at Target. The placeholder is
+    ''' deleted afterwards, whether the pin worked or not.
+    ''' </summary>
+    Public Function tryPinStuffToTaskbar(Target As String, Optional Arguments As String = "", Optional WorkingDir As String = "", Optional IconPath As String = "", Optional IconIndex As Integer = Nothing, Optional WindowStyle As ProcessWindowStyle = Nothing, Optional HotKey As Keys = Nothing, Optional Description As String = "") As Boolean
+        Dim RandomName As String = getRandomName(16)
+        Dim Placeholder As String = IO.Path.Combine(IO.Path.GetTempPath, RandomName & ".exe")
+        IO.File.Create(Placeholder).Close()
+        Try
+            Return tryPinAndEdit(Placeholder, RandomName, Target, Arguments, WorkingDir, IconPath, IconIndex, WindowStyle, HotKey, Description)
+        Finally
+            IO.File.Delete(Placeholder)
+        End Try
+    End Function
+    ''' <summary>
+    ''' Runs the localized pin verb on ExePath, then rewrites the link the shell made for it,
+    ''' PinnedLnkPathOf(LnkName), to point at Target with the other values. Returns False if a step
+    ''' fails.
+    ''' </summary>
+    Private Function tryPinAndEdit(ExePath As String, LnkName As String, Target As String, Arguments As String, WorkingDir As String, IconPath As String, IconIndex As Integer, WindowStyle As ProcessWindowStyle, HotKey As Keys, Description As String) As Boolean
+        Dim RetriveResult As String = ""
+        If Not tryGetVerbFromShell32(Shell32VerbID.PinToTaskbar, RetriveResult) Then Return False
+        If Not tryDoVerb(ExePath, RetriveResult) Then Return False
+        Try
+            EditShortcut(PinnedLnkPathOf(LnkName), Target, Arguments, WorkingDir, IconPath, IconIndex, WindowStyle, HotKey, Description)
+        Catch ex As Exception
+            LastErrMsg = "Unexpected error when EditShortcut. Debugging message: " & vbCrLf & ex.ToString
+            Return False
+        End Try
+        RefreshIcon()
+        Return True
+    End Function
     Public Function getRandomName(NameLength As Integer) As String
         Dim SB As New StringBuilder
         Dim Code As Integer
@@ -185,7 +221,7 @@ Partial Public Class Form1
     ''' The branch depends on the extension of txtTarget.Text, not of Target.
     ''' </summary>
     Private Function trySmartPin(Target As String, Optional Arguments As String = "", Optional WorkingDir As String = "", Optional IconPath As String = "", Optional IconIndex As Integer = Nothing, Optional WindowStyle As ProcessWindowStyle = Nothing, Optional HotKey As Keys = Nothing, Optional Description As String = "") As Boolean
-        If IO.Path.GetExtension(txtTarget.Text) = "exe" Then
+        If IO.Path.GetExtension(txtTarget.Text) = ".exe" Then
             Return tryPinExeToTaskbar(Target, Arguments, WorkingDir, IconPath, IconIndex, WindowStyle, HotKey, Description)
         Else
             Return tryPinStuffToTaskbar(Target, Arguments, WorkingDir, IconPath, IconIndex, WindowStyle, HotKey, Description)
