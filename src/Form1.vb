@@ -309,7 +309,10 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        tryUnpinExeFromTaskbar(txtTarget.Text)
+        If Not tryUnpinExeFromTaskbar(txtTarget.Text) Then
+            MsgBox("Failed!" & vbCrLf & LastErrMsg, , "Failed...")
+            Return
+        End If
         ' Broadcasts an association change so the shell redraws icons after the unpin.
         RefreshIcon()
         Me.Close()

@@ -20,6 +20,23 @@ Module FormAccess
         GetType(Control).GetMethod("OnKeyDown", Flags).Invoke(Box, {New KeyEventArgs(KeyData)})
         Return Box.Text
     End Function
+
+    ''' <summary>Runs Click while a timer closes each message box it opens, and returns their captions.</summary>
+    Function AnswerMessageBoxes(Click As Action) As String()
+        Dim Captions As New List(Of String)
+        Using Timer As New Timer With {.Interval = 200}
+            AddHandler Timer.Tick,
+                Sub()
+                    For Each Box In Application.OpenForms.OfType(Of Form).Where(Function(F) F.Modal).ToArray
+                        Captions.Add(Box.Text)
+                        Box.Close()
+                    Next
+                End Sub
+            Timer.Start()
+            Click()
+        End Using
+        Return Captions.ToArray
+    End Function
 End Module
 
 Public Class FormTests

@@ -45,6 +45,12 @@ Public Class PinTests
                 Assert.True(Form.tryUnpinExeFromTaskbar(ExePath))
                 Assert.False(IO.File.Exists(LnkPath))
                 Assert.False(Form.tryUnpinExeFromTaskbar(ExePath))
+
+                ' Clicking Unpin with nothing pinned says it failed and leaves the window open.
+                Form.Controls("txtTarget").Text = ExePath
+                Form.Show()
+                Assert.Equal({"Failed..."}, AnswerMessageBoxes(Sub() CallPrivate(Form, "Button2_Click", Form, EventArgs.Empty)))
+                Assert.True(Form.Visible)
             End Sub)
     End Sub
 
