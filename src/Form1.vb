@@ -64,7 +64,7 @@ Partial Public Class Form1
         ' argument counts the terminating null.
         Dim SB As New StringBuilder(256 - 1)
         Dim Shell32 As IntPtr = LoadLibrary("Shell32.dll")
-        If Not Shell32 <> Nothing Then
+        If Shell32 = IntPtr.Zero Then
             MsgBox("Error getting the handle when LoadLibrary (Shell32.dll)")
             Return False
         End If
@@ -153,9 +153,9 @@ Partial Public Class Form1
     ''' fails.
     ''' </summary>
     Public Function tryUnpinExeFromTaskbar(ExePath As String) As Boolean
-        Dim RetriveResult As String = ""
-        If Not tryGetVerbFromShell32(Shell32VerbID.UnpinFromTaskbar, RetriveResult) Then Return False
-        Return tryDoVerb(ExePath, RetriveResult)
+        Dim VerbName As String = ""
+        If Not tryGetVerbFromShell32(Shell32VerbID.UnpinFromTaskbar, VerbName) Then Return False
+        Return tryDoVerb(ExePath, VerbName)
     End Function
     Public Function tryPinExeToTaskbar(Target As String, Optional Arguments As String = "", Optional WorkingDir As String = "", Optional IconPath As String = "", Optional IconIndex As Integer = Nothing, Optional WindowStyle As ProcessWindowStyle = Nothing, Optional HotKey As Keys = Nothing, Optional Description As String = "") As Boolean
         Return tryPinAndEdit(Target, IO.Path.GetFileNameWithoutExtension(Target), Target, Arguments, WorkingDir, IconPath, IconIndex, WindowStyle, HotKey, Description)
@@ -181,9 +181,9 @@ Partial Public Class Form1
     ''' fails.
     ''' </summary>
     Private Function tryPinAndEdit(ExePath As String, LnkName As String, Target As String, Arguments As String, WorkingDir As String, IconPath As String, IconIndex As Integer, WindowStyle As ProcessWindowStyle, HotKey As Keys, Description As String) As Boolean
-        Dim RetriveResult As String = ""
-        If Not tryGetVerbFromShell32(Shell32VerbID.PinToTaskbar, RetriveResult) Then Return False
-        If Not tryDoVerb(ExePath, RetriveResult) Then Return False
+        Dim VerbName As String = ""
+        If Not tryGetVerbFromShell32(Shell32VerbID.PinToTaskbar, VerbName) Then Return False
+        If Not tryDoVerb(ExePath, VerbName) Then Return False
         Try
             EditShortcut(PinnedLnkPathOf(LnkName), Target, Arguments, WorkingDir, IconPath, IconIndex, WindowStyle, HotKey, Description)
         Catch ex As Exception
@@ -214,7 +214,7 @@ Partial Public Class Form1
 
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        trypinExeFromTaskbar()
+        PinTargetToTaskbar()
     End Sub
 
     ''' <summary>
@@ -318,10 +318,8 @@ Partial Public Class Form1
         Me.Close()
     End Sub
 
-    Public Sub trypinExeFromTaskbar()
-        Dim WinStyle As ProcessWindowStyle = ProcessWindowStyle.Normal
-
-        If trySmartPin(txtTarget.Text, txtArgu.Text, txtWorkingDir.Text, IconPath, IconIndex, WinStyle, CurrentHotKey, txtDesc.Text) Then
+    Public Sub PinTargetToTaskbar()
+        If trySmartPin(txtTarget.Text, txtArgu.Text, txtWorkingDir.Text, IconPath, IconIndex, ProcessWindowStyle.Normal, CurrentHotKey, txtDesc.Text) Then
             MsgBox("Succeed to pin the Sticky Notes to taskbar.", , "OK!")
         Else
             MsgBox("Failed!" & vbCrLf & LastErrMsg, , "Failed...")
